@@ -110,7 +110,7 @@ Partial Public Class passwords_shared_requestaccesspopup
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Title As Global.System.Web.UI.WebControls.Label
+    Protected Shadows Title As Global.System.Web.UI.WebControls.Label
 
     '''<summary>
     '''Description2 control.
