@@ -18,6 +18,20 @@ Namespace Passwordstate
             Return dt
         End Function
 
+        ''' <summary>
+        ''' The signed-in user's rows (column Permissions) of an ACL table for the item whose key is ID,
+        ''' given to the user directly or through a security group.
+        ''' </summary>
+        Public Shared Function QueryUserACL(ByVal ACLTable As String, ByVal KeyColumn As String, ByVal ID As String) As DataTable
+            Dim SQL As String = "SELECT " & ACLTable & ".Permissions FROM [" & ACLTable & "] "
+            SQL += "LEFT JOIN [SecurityGroupsMembership] ON SecurityGroupsMembership.SecurityGroupID = " & ACLTable & ".SecurityGroupID "
+            SQL += "WHERE (" & ACLTable & "." & KeyColumn & " = @ID) AND (" & ACLTable & ".UserID = @UserID OR SecurityGroupsMembership.UserID = @UserID)"
+            Dim command As SqlCommand = NewCommand(SQL)
+            command.Parameters.AddWithValue("@ID", ID)
+            command.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
+            Return QueryTable(command)
+        End Function
+
         Public Shared Function ExecuteScalar(ByVal command As SqlCommand) As Object
             Using command.Connection
                 command.Connection.Open()

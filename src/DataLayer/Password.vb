@@ -7,13 +7,7 @@ Namespace Passwordstate
         ''' directly or through a security group.
         ''' </summary>
         Public Shared Function QueryPasswordsACLForUser(ByVal Parameters() As String) As DataTable
-            Dim SQL As String = "SELECT PasswordsACL.Permissions FROM [PasswordsACL] "
-            SQL += "LEFT JOIN [SecurityGroupsMembership] ON SecurityGroupsMembership.SecurityGroupID = PasswordsACL.SecurityGroupID "
-            SQL += "WHERE (PasswordsACL.PasswordID = @PasswordID) AND (PasswordsACL.UserID = @UserID OR SecurityGroupsMembership.UserID = @UserID)"
-            Dim command As SqlCommand = Database.NewCommand(SQL)
-            command.Parameters.AddWithValue("@PasswordID", Parameters(0))
-            command.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
-            Return Database.QueryTable(command)
+            Return Database.QueryUserACL("PasswordsACL", "PasswordID", Parameters(0))
         End Function
 
     End Class

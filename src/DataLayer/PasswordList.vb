@@ -13,13 +13,7 @@ Namespace Passwordstate
         ''' The signed-in user's rows of the list's ACL, given directly or through a security group.
         ''' </summary>
         Public Shared Function CheckPasswordListFolderPermission(ByVal PasswordListID As String) As DataTable
-            Dim SQL As String = "SELECT PasswordListsACL.Permissions FROM [PasswordListsACL] "
-            SQL += "LEFT JOIN [SecurityGroupsMembership] ON SecurityGroupsMembership.SecurityGroupID = PasswordListsACL.SecurityGroupID "
-            SQL += "WHERE (PasswordListsACL.PasswordListID = @PasswordListID) AND (PasswordListsACL.UserID = @UserID OR SecurityGroupsMembership.UserID = @UserID)"
-            Dim command As SqlCommand = Database.NewCommand(SQL)
-            command.Parameters.AddWithValue("@PasswordListID", PasswordListID)
-            command.Parameters.AddWithValue("@UserID", HttpContext.Current.Session("UserID"))
-            Return Database.QueryTable(command)
+            Return Database.QueryUserACL("PasswordListsACL", "PasswordListID", PasswordListID)
         End Function
 
         ''' <summary>
