@@ -351,6 +351,7 @@ Partial Class passwords_shared_requestaccesspopup
         Dim ErrorLocation As String = ""
         Dim SQL As String = ""
         Dim ApproverCount As Integer = 0
+        Dim ApproverIDs As New System.Collections.Generic.List(Of String)
 
         Try
             Using connection As New SqlClient.SqlConnection(ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
@@ -379,6 +380,7 @@ Partial Class passwords_shared_requestaccesspopup
                 If reader.HasRows Then
                     While reader.Read()
                         ApproverCount = ApproverCount + 1
+                        ApproverIDs.Add(reader("UserID").ToString)
 
                         If AddToRequestForApproval Then
                             Passwordstate.PasswordList.AddAccessRequestApprovers(AccessRequestID, reader("UserID").ToString)
@@ -403,9 +405,8 @@ Partial Class passwords_shared_requestaccesspopup
             ' Add users with the "Include Approvers on 'All' Requests" feature access
             If Session("IncludeApproversAllRequests") = "True" Then
 
-                ' Additional Approvers are added to every request here. No check is made against
-                ' the list admins found above, so the count includes them even if they were
-                ' already counted.
+                ' Additional Approvers are added to every request here, except those already
+                ' found above as list admins, so each approver is added and counted once.
                 Dim dt3 As New DataTable
                 Dim dr3 As DataRow
 
@@ -413,6 +414,7 @@ Partial Class passwords_shared_requestaccesspopup
 
                 If dt3.Rows.Count <> 0 Then
                     For Each dr3 In dt3.Rows
+                        If ApproverIDs.Contains(dr3("UserID").ToString) Then Continue For
                         ApproverCount = ApproverCount + 1
 
                         If AddToRequestForApproval Then
@@ -476,7 +478,8 @@ Partial Class passwords_shared_requestaccesspopup
 
         Catch ex As Exception
             ' Only these two messages redirect to the error page. Any other error is logged,
-            ' RA_ApproverCount keeps its earlier session value, and the page continues.
+            ' RA_ApproverCount keeps its earlier session value, and the page continues, except
+            ' on Submit, which goes to the error page rather than report the request as sent.
             If ex.Message = "RedirectException" Or ex.Message = "Padding is invalid and cannot be removed." Then
                 If ErrorLocation.ToString = "" Then ErrorLocation = "/error/dataintegrityerror.aspx?method=" & HttpContext.Current.Server.UrlEncode(System.Reflection.MethodBase.GetCurrentMethod().Name)
                 HttpContext.Current.Response.Redirect(ErrorLocation, True)
@@ -484,6 +487,7 @@ Partial Class passwords_shared_requestaccesspopup
                 HttpContext.Current.Session("ErrorCode") = ex.Message.ToString
                 HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString
                 Common.AddDebugInfoData("General Error", "Error Code = " + ex.Message.ToString + ", " + "StackTrace = " + ex.StackTrace.ToString, "Error")
+                If AddToRequestForApproval Then HttpContext.Current.Response.Redirect("/error/dataintegrityerror.aspx?method=" & HttpContext.Current.Server.UrlEncode(System.Reflection.MethodBase.GetCurrentMethod().Name), True)
             End If
         End Try
 

@@ -87,6 +87,7 @@ Public Class RequestAccessTests
         Dim Admin As Long = NewUser()
         Settings(True, True)
         Assert.Equal({"4", Admin.ToString}, SubmitAndReadApprovers(NewList(False, 1, Admin)))
+        Assert.Equal({"4"}, SubmitAndReadApprovers(NewList(False, 1, 4)))
 
         Settings(False, True)
         Assert.Equal({"4"}, SubmitAndReadApprovers(NewList(False, 1)))
