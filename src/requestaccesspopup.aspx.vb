@@ -110,7 +110,7 @@ Partial Class passwords_shared_requestaccesspopup
         dt = Passwordstate.PasswordList.QueryPasswordLists(Parameters)
 
         If dt.Rows.Count = 0 Then
-            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString
+            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
             ' With endResponse False the request does not end here. The loop below then runs over
             ' zero rows, and Page_Load carries on with the remaining calls.
             Response.Redirect("/error/recordnotfound.aspx", False)
@@ -284,7 +284,7 @@ Partial Class passwords_shared_requestaccesspopup
         ' than creating a request.
         If Session("UserID") = "" Or PasswordListID = "" Or PasswordList = "" Then
             Dim CloseWindow As String = "Cancel_Clicked();"
-            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", CloseWindow.ToString, True)
+            ScriptManager.RegisterStartupScript(Me, Me.GetType(), "CloseWindow", CloseWindow, True)
         Else
             If PreChecksOkay() = True Then
 
@@ -481,12 +481,12 @@ Partial Class passwords_shared_requestaccesspopup
             ' RA_ApproverCount keeps its earlier session value, and the page continues, except
             ' on Submit, which goes to the error page rather than report the request as sent.
             If ex.Message = "RedirectException" Or ex.Message = "Padding is invalid and cannot be removed." Then
-                If ErrorLocation.ToString = "" Then ErrorLocation = "/error/dataintegrityerror.aspx?method=" & HttpContext.Current.Server.UrlEncode(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                If ErrorLocation = "" Then ErrorLocation = "/error/dataintegrityerror.aspx?method=" & HttpContext.Current.Server.UrlEncode(System.Reflection.MethodBase.GetCurrentMethod().Name)
                 HttpContext.Current.Response.Redirect(ErrorLocation, True)
             Else
-                HttpContext.Current.Session("ErrorCode") = ex.Message.ToString
-                HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString
-                Common.AddDebugInfoData("General Error", "Error Code = " + ex.Message.ToString + ", " + "StackTrace = " + ex.StackTrace.ToString, "Error")
+                HttpContext.Current.Session("ErrorCode") = ex.Message
+                HttpContext.Current.Session("stacktrace") = ex.StackTrace
+                Common.AddDebugInfoData("General Error", "Error Code = " + ex.Message + ", " + "StackTrace = " + ex.StackTrace, "Error")
                 If AddToRequestForApproval Then HttpContext.Current.Response.Redirect("/error/dataintegrityerror.aspx?method=" & HttpContext.Current.Server.UrlEncode(System.Reflection.MethodBase.GetCurrentMethod().Name), True)
             End If
         End Try
@@ -523,21 +523,21 @@ Partial Class passwords_shared_requestaccesspopup
 
         If PasswordID = 0 Then
             If Description.ToString = "" Then
-                Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID.ToString & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList.ToString, False) & "</a><br />"
+                Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList, False) & "</a><br />"
                 Body &= "<strong>Tree Path:</strong> " & Common.StripHTML(TreePath, False) & "<br />"
             Else
-                Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID.ToString & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList.ToString, False) & "</a> (" & Common.StripHTML(Description.ToString, False) & ")<br />"
+                Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList, False) & "</a> (" & Common.StripHTML(Description.ToString, False) & ")<br />"
                 Body &= "<strong>Tree Path:</strong> " & Common.StripHTML(TreePath, False) & "<br />"
             End If
             Body &= "<strong>Password Title:</strong> Not Applicable - Request is for access to entire Password List<br />"
         Else
-            Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID.ToString & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList.ToString, False) & "</a><br />"
+            Body &= "<strong>Password List:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/plid=" & PasswordListID & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(PasswordList, False) & "</a><br />"
             If Description.ToString = "" Then
                 ' Title.Text holds the HTML-encoded title set in Page_Load, not the raw session
                 ' value.
-                Body &= "<strong>Password Title:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/pid=" & PasswordID.ToString & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(Title.Text.ToString, False) & "</a><br />"
+                Body &= "<strong>Password Title:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/pid=" & PasswordID & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(Title.Text, False) & "</a><br />"
             Else
-                Body &= "<strong>Password Title:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/pid=" & PasswordID.ToString & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(Title.Text.ToString, False) & "</a> (" & Common.StripHTML(Description.ToString, False) & ")<br />"
+                Body &= "<strong>Password Title:</strong> <a href='" & Common.StripHTML(HttpContext.Current.Session("SiteURL"), False) & "/pid=" & PasswordID & "' title=" & Chr(34) & Chr(34) & ">" & Common.StripHTML(Title.Text, False) & "</a> (" & Common.StripHTML(Description.ToString, False) & ")<br />"
             End If
 
         End If
