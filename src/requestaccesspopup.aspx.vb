@@ -271,13 +271,12 @@ Partial Class passwords_shared_requestaccesspopup
 
     Protected Sub SubmitButton_Click(sender As Object, e As EventArgs) Handles SubmitButton.Click
 
-        Dim AccessRequestID As String
+        Dim AccessRequestID As String = ""
         Dim PasswordListID As String = Session("RA_PasswordListID")
         Dim PasswordList As String = Session("PasswordList")
         Dim Description As String = Session("RA_Description")
         Dim PasswordID As String = Session("RA_PasswordID")
         Dim PasswordTitle As String = Session("RA_Title")
-        AccessRequestID = ""
         Dim NoApprovers As String = ""
 
         ' If the session has lost its user or list, the popup is closed by client script rather
